@@ -21,7 +21,7 @@ Public Class Form1
 
     Public typ_pliku_EPP() As String
 
-    Public pDokumenty_EDK As JK_Bibliotekax_4.JK_Struktury.Dokumenty_EDK_Class
+    Public pDokumenty_EDK As New JK_Bibliotekax_4.JK_Struktury.Dokumenty_EDK_Class
     Public Sub New()
         ' To wywołanie metody jest wymagane przez projektanta.
         InitializeComponent()
@@ -497,7 +497,7 @@ Public Class Form1
 
         Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
 
-        If Not OpenFileDialog1.FileName = "*.epp" Then
+        If Not OpenFileDialog1.FileName = "*.txt" Then
 
 
             'Pokazuję okno postępu.
@@ -529,7 +529,7 @@ Public Class Form1
 
 
                 'Zapisuję do pliku tymczasowego tylko dokumenty wybranych rodzajów
-                For i As Integer = 1 To retStrArr.Length - 2
+                For i As Integer = 1 To retStrArr.Length - 1
                     Dim dokumenty() As String = retStrArr(i).Split(New String() {"[ZAWARTOSC]"}, StringSplitOptions.None)
                     Try
                         ' A section is kept only when the first header field, with quotes removed,
