@@ -60,6 +60,7 @@ Public Module JK_Struktury
             Public Magazyn_Zrodlowy As String
             Public Magazyn_Docelowy As String
             Public TypRejestru As Integer
+            Public DataDokumentu As Date
             Public DataWystawienia As Date
             Public DataOperacji As Date
             Public Platnosci As Integer

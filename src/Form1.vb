@@ -502,12 +502,14 @@ Public Class Form1
 
             'Pokazuję okno postępu.
             Call JK_Progres_Pokaz_Center_Form(Me, JK_Progres)
+            Dim reader As System.IO.StreamReader = Nothing
+            Dim writer As System.IO.StreamWriter = Nothing
             Try
                 ' The same Windows-1250 encoding reads the source, writes the temp file and reads
                 ' it back, so characters round-trip unchanged.
                 Dim encoding As System.Text.Encoding = System.Text.Encoding.GetEncoding("Windows-1250")
 
-                Dim reader As New System.IO.StreamReader(OpenFileDialog1.FileName, encoding)
+                reader = New System.IO.StreamReader(OpenFileDialog1.FileName, encoding)
 
                 Dim tbl_Faktury_pos As New ArrayList
                 Dim tbl_Towary_pos As New ArrayList
@@ -515,11 +517,12 @@ Public Class Form1
                 Dim tmp_pozycja As New ArrayList
 
                 txtLine = reader.ReadToEnd()
+                reader.Close()
 
                 ' The temp file is the chosen file name plus "_tmp" in the temp folder. An
                 ' existing file of that name is overwritten, and the file is deleted after reading
                 ' whether or not the read succeeded.
-                Dim writer As New System.IO.StreamWriter(System.IO.Path.GetTempPath & OpenFileDialog1.SafeFileName & "_tmp", False, encoding)
+                writer = New System.IO.StreamWriter(System.IO.Path.GetTempPath & OpenFileDialog1.SafeFileName & "_tmp", False, encoding)
 
                 ' retStrArr(0) is the file header before the first [NAGLOWEK]. It is copied
                 ' unchanged so that the reads below find the info line in the same place.
@@ -710,6 +713,8 @@ Public Class Form1
                 My.Application.DoEvents()
 
             Catch ex As Exception
+                If Not IsNothing(writer) Then writer.Close()
+                If Not IsNothing(reader) Then reader.Close()
                 Call JK_Progres_Ukryj(JK_Progres)
 
                 Call JK_Bibliotekax_4.Module_Komunikat.JK_Komunikat(JK_Bibliotekax_4.JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Bibliotekax_4.JK_Funkcje_Graficzne._Ikona.Wykrzyknik, "Błąd", ex.Message, "", JK_Bibliotekax_4.JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Bibliotekax_4.JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Bibliotekax_4.JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
@@ -878,7 +883,7 @@ Public Class Form1
                             Ob_EDK.TypRejestru = 101
                         End If
                         Try
-                            Ob_EDK.DataWystawienia = CDate(Format(CInt(Mid(tmp_dokument(22).ToString.Trim, 1, 8)), "0000-00-00"))
+                            Ob_EDK.DataDokumentu = CDate(Format(CInt(Mid(tmp_dokument(22).ToString.Trim, 1, 8)), "0000-00-00"))
                             Ob_EDK.DataOperacji = CDate(Format(CInt(Mid(tmp_dokument(22).ToString.Trim, 1, 8)), "0000-00-00"))
                             Ob_EDK.DataWystawienia = CDate(Format(CInt(Mid(tmp_dokument(21).ToString.Trim, 1, 8)), "0000-00-00"))
                         Catch ex As Exception
