@@ -1,5 +1,5 @@
 ''' <summary>
-''' The base form of the programs: a status strip on top (server and database, see Tabeal_STAT) and
+''' The base form of the programs: a status strip on top (server and database, see Tabela_STAT) and
 ''' one at the bottom holding TSL_Status.
 ''' </summary>
 Public Class Form_Pusta

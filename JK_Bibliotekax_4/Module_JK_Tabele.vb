@@ -34,7 +34,7 @@ Public Module Module_JK_Tabele
             Connection_Baza.Open()
             Tabela_WykonajPolecenie_Baza_Command = Connection_Baza.CreateCommand
             Forma.Tag = True
-            Tabeal_STAT()
+            Tabela_STAT()
         Catch ex As Exception
             Forma.Tag = False
             JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Wykrzyknik, "Błąd połączenia z bazą danych", ex.Message, "", JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
@@ -56,7 +56,7 @@ Public Module Module_JK_Tabele
     End Function
 
     ''' <summary>Shows the connected server and database in the form's top status strip.</summary>
-    Public Sub Tabeal_STAT()
+    Public Sub Tabela_STAT()
         Forma_Glowna.SS_Gorny.Items.Clear()
         Forma_Glowna.SS_Gorny.Items.Add("Serwer: " & Connection_Baza.DataSource & "   Baza: " & Connection_Baza.Database)
     End Sub

@@ -782,7 +782,7 @@ Public Class Form1
             Tabela_WykonajPolecenie_Baza_Command.Connection = Connection_Baza
             Tabela_WykonajPolecenie_Baza_Command.CommandTimeout = 15
             Tabela_WykonajPolecenie_Baza_Command.CommandType = CommandType.Text
-            Call JK_Bibliotekax_4.Module_JK_Tabele.Tabeal_STAT()
+            Call JK_Bibliotekax_4.Module_JK_Tabele.Tabela_STAT()
         End If
 
         Exit Sub
