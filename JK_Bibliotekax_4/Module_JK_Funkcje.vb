@@ -2,7 +2,7 @@ Public Module Module_JK_Funkcje
     Private Const Klucz_Biblioteki As String = "JK_Bibliotekax_4"
 
     ''' <summary>Lets the window process its messages.</summary>
-    Public Sub oo()
+    Public Sub JK_DoEvents()
         Application.DoEvents()
     End Sub
 

@@ -355,9 +355,9 @@ Public Class Form1
                                             ' document is reported by the outer Catch without
                                             ' being saved.
                                             pKontr = JK_OPT_Dodaj_KNT(JK_OPT_Login, JK_OPT_Sesja, tmp_podmiot, True, True)
-                                            JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                                            JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                                         Catch ex_kontr As Exception
-                                            JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                                            JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                                         End Try
                                     Else
                                         pKontr = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item(" Knt_KntID = 1 ")
@@ -388,9 +388,9 @@ Public Class Form1
                                             tmp_podmiot.Adres.Miasto = tmp_dokument(14)
                                             tmp_podmiot.Adres.Ulica = tmp_dokument(16)
                                             pKontr = JK_OPT_Dodaj_KNT(JK_OPT_Login, JK_OPT_Sesja, tmp_podmiot, True, True)
-                                            JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                                            JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                                         Catch ex_kontr As Exception
-                                            JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                                            JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                                         End Try
                                     Else
                                         pKontr = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item(" Knt_KntID = 1 ")
@@ -438,7 +438,7 @@ Public Class Form1
                         End With
 
                         JK_OPT_Sesja.Save()
-                        Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                        Call JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                     Catch ex As Exception
                         If Not IsNothing(ex.InnerException) Then
                             Call Form_Status_Dodaj_Opis("#CBłąd generowania zapisu EDK! " & vbNewLine & ex.Message & vbNewLine & ex.InnerException.Message & vbNewLine & row_dokument(0).ToString(), False, "", False, False)
@@ -495,7 +495,7 @@ Public Class Form1
         tbl_Faktury_Rejestr.AddRange(_Rozchodowe)
 
 
-        Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+        Call JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
 
         If Not OpenFileDialog1.FileName = "*.txt" Then
 
@@ -893,7 +893,7 @@ Public Class Form1
                         ' Documents without an item block have an empty list and get no additional
                         ' amounts.
                         If row_dokument(1).count > 0 Then
-                            Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                            Call JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                             For Each pozyc_doc As String In row_dokument(1)
                                 Dim tmp_c_pozyc() As String = pozyc_doc.Split(",")
                                 Dim Ob_EDK_Kwota_pozycji As New JK_Bibliotekax_4.JK_Struktury.KwotyDodatkowe_Class.KwotaDodatkowa_Class
@@ -908,7 +908,7 @@ Public Class Form1
                                 Ob_EDK_Kwota_pozycji.Kwota = 0
 
                                 Ob_EDK.Add_KwotaDodatkowa(Ob_EDK_Kwota_pozycji)
-                                Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                                Call JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
                             Next
                         End If
 
@@ -916,7 +916,7 @@ Public Class Form1
                         Ob_EDK.Kwota = tmp_dokument(30).ToString.Trim.Replace(".", ",")
 
                         pDokumenty_EDK.AddNew(Ob_EDK)
-                        Call JK_Bibliotekax_4.Module_JK_Funkcje.oo()
+                        Call JK_Bibliotekax_4.Module_JK_Funkcje.JK_DoEvents()
 
                     Catch ex As Exception
                         If Not IsNothing(ex.InnerException) Then
