@@ -146,19 +146,19 @@ Public Class Form1
                     Dim Kwota_dok_EDK As Double = tmp_dokument(29).Trim.Replace(".", ",")
                     Dim Faktura_dodana As Boolean = False
 
-                    Dim Nr_dok_z_EDK As String = tmp_dokument(10).Trim.Replace("""", "")
+                    Dim Magazyn_docelowy As String = tmp_dokument(10).Trim.Replace("""", "")
                     For Each row_zap_zagr As Object() In zapisy_zagregowane
                         ' The key is type code, month and column 10, which the per-document path
                         ' writes as the target warehouse. A key is added only when no row matched,
                         ' so each key exists once and at most one row is updated.
-                        If row_zap_zagr(0) = Strona_dokumentu And row_zap_zagr(1) = Miesiac_dokumentu And row_zap_zagr(4) = Nr_dok_z_EDK Then
+                        If row_zap_zagr(0) = Strona_dokumentu And row_zap_zagr(1) = Miesiac_dokumentu And row_zap_zagr(4) = Magazyn_docelowy Then
                             row_zap_zagr(2) += Kwota_dok_EDK
                             row_zap_zagr(3) += 1
                             Faktura_dodana = True
                         End If
                     Next
                     If Faktura_dodana = False Then _
-                    zapisy_zagregowane.Add(New Object() {Strona_dokumentu, Miesiac_dokumentu, Kwota_dok_EDK, 1, Nr_dok_z_EDK})
+                    zapisy_zagregowane.Add(New Object() {Strona_dokumentu, Miesiac_dokumentu, Kwota_dok_EDK, 1, Magazyn_docelowy})
                 Catch ex As Exception
                     Call Form_Status_Dodaj_Opis("#CBłąd! => " & row_dokument(0).ToString, False, "", False, False)
 
